@@ -93,6 +93,7 @@ Public Class DateTxt
         End Get
         Set(ByVal Value As Color)
             _backcolor = Value
+            txtdate.BackColor = Value
         End Set
     End Property
 

@@ -130,6 +130,20 @@ Public Class DateTxtTests
     End Sub
 
     <Fact>
+    Public Sub BackgroundColourReachesTheTextBoxBeforeAndAfterShowing()
+        Using window As New Form
+            Dim unshown As New DateText.DateTxt With {.背景色 = Color.LightYellow}
+            window.Controls.Add(unshown)
+            window.Show()
+            Application.DoEvents()
+            Assert.Equal(Color.LightYellow, unshown.Controls.OfType(Of TextBox)().Single().BackColor)
+        End Using
+        box.背景色 = Color.LightBlue
+        Application.DoEvents()
+        Assert.Equal(Color.LightBlue, txt.BackColor)
+    End Sub
+
+    <Fact>
     Public Sub HeightStaysThatOfTheTextBox()
         box.Size = New Size(150, 60)
         Assert.Equal(150, box.Width)
