@@ -22,8 +22,9 @@ Public Class DateTxt
         RaiseEvent XY_ChangeSelectedValue()
     End Sub
     Private Sub txtdate_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtdate.TextChanged
-        ' Dashes are added only while typing at the end. Setting Text re-enters this handler, but
-        ' the new lengths of 5 and 8 match no branch.
+        ' Dashes are added only while typing at the end, not after Backspace or Delete. Setting Text
+        ' re-enters this handler, but the new lengths of 5 and 8 match no branch.
+        If _deleting Then Exit Sub
         If txtdate.TextLength = 4 And txtdate.SelectionStart = txtdate.TextLength Then
             txtdate.Text = txtdate.Text & "-"
             txtdate.SelectionStart = txtdate.TextLength
@@ -47,7 +48,7 @@ Public Class DateTxt
     End Sub
 
     Private Sub txtdate_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtdate.KeyPress
-        Dim KeyAsc As Int16 = Asc(e.KeyChar)
+        Dim KeyAsc As Integer = Asc(e.KeyChar)
         ' Only digits, Backspace and Enter get through, so dashes come only from the TextChanged
         ' handler.
         If (KeyAsc < 48 Or KeyAsc > 57) And KeyAsc <> 8 And KeyAsc <> 13 Then e.Handled = True
@@ -59,7 +60,7 @@ Public Class DateTxt
         If txtdate.SelectionStart() < 5 Then
             txtdate.SelectionStart() = 0
             txtdate.SelectionLength() = 4
-        ElseIf txtdate.SelectionStart() > 5 And txtdate.SelectionStart() < 8 Then
+        ElseIf txtdate.SelectionStart() > 4 And txtdate.SelectionStart() < 8 Then
             txtdate.SelectionStart() = 5
             txtdate.SelectionLength() = 2
         ElseIf txtdate.SelectionStart() > 7 Then
@@ -69,7 +70,9 @@ Public Class DateTxt
     End Sub
 
 
+    Private _deleting As Boolean
     Private Sub txtdate_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtdate.KeyDown
+        _deleting = e.KeyCode = Keys.Back Or e.KeyCode = Keys.Delete
         If e.KeyCode = Keys.Enter Then
             If Not IsDate(txtdate.Text) Then
                 MsgBox("无效日期，请重新输入！", 48, "PELDAREL Studio")
@@ -77,6 +80,7 @@ Public Class DateTxt
                 Exit Sub
             Else
                 txtdate.Text = Format(CDate(txtdate.Text), "yyyy-MM-dd")
+                Value = txtdate.Text
             End If
         End If
     End Sub
@@ -108,10 +112,10 @@ Public Class DateTxt
             Try
                 If Value <> "" Then
                     If IsDate(Value) Then
-                        dt1.Value() = CDate(Value)
-                        ' ShowText runs even when the date is unchanged, because ValueChanged does
+                        ' ShowText runs only when the date is unchanged, because ValueChanged does
                         ' not fire then.
-                        ShowText()
+                        If dt1.Value() = CDate(Value) Then ShowText()
+                        dt1.Value() = CDate(Value)
                     End If
                 Else
                     txtdate.Text = ""

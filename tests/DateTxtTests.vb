@@ -77,6 +77,12 @@ Public Class DateTxtTests
         txt.Text = ""
         Type("2024125")
         Assert.Equal("2024-12-5", txt.Text)
+        txt.Text = ""
+        Type("2024")
+        Raise("OnKeyDown", New KeyEventArgs(Keys.Back))
+        txt.Select(4, 1)
+        txt.SelectedText = ""
+        Assert.Equal("2024", txt.Text)
     End Sub
 
     <Fact>
@@ -84,6 +90,9 @@ Public Class DateTxtTests
         txt.Text = "2024-01-5"
         Raise("OnKeyDown", New KeyEventArgs(Keys.Enter))
         Assert.Equal("2024-01-05", txt.Text)
+        Assert.Equal(New Date(2024, 1, 5), picker.Value)
+        Assert.Equal("2024-01-05", box.Text)
+        Assert.Equal(1, raised)
         Assert.Equal(0, dialogs)
 
         txt.Text = "2024-02-30"
