@@ -75,7 +75,7 @@ Public Class DateTxt
         _deleting = e.KeyCode = Keys.Back Or e.KeyCode = Keys.Delete
         If e.KeyCode = Keys.Enter Then
             If Not IsDate(txtdate.Text) Then
-                MsgBox("无效日期，请重新输入！", 48, "PELDAREL Studio")
+                MsgBox("无效日期，请重新输入！", MsgBoxStyle.Exclamation, "PELDAREL Studio")
                 txtdate.SelectAll()
                 Exit Sub
             Else
@@ -121,7 +121,7 @@ Public Class DateTxt
                     txtdate.Text = ""
                 End If
             Catch Ex As Exception
-                MsgBox("要求是日期值！", 64)
+                MsgBox("要求是日期值！", MsgBoxStyle.Information)
             End Try
         End Set
     End Property
