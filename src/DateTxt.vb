@@ -31,9 +31,9 @@ Public Class DateTxt
         ElseIf txtdate.TextLength = 6 And txtdate.SelectionStart = txtdate.TextLength Then
             ' A single month digit above 1 cannot start a two-digit month, so it is zero-padded at
             ' once: "2024-3" becomes "2024-03-".
-            Dim I As Int16 = Val(txtdate.Text.Substring(5, 1))
-            If I > 1 Then
-                txtdate.Text = txtdate.Text.Substring(0, 5) & Format(I, "00") & "-"
+            Dim MonthDigit As Int16 = Val(txtdate.Text.Substring(5, 1))
+            If MonthDigit > 1 Then
+                txtdate.Text = txtdate.Text.Substring(0, 5) & Format(MonthDigit, "00") & "-"
                 txtdate.SelectionStart = txtdate.TextLength
             End If
         ElseIf txtdate.TextLength = 7 And txtdate.SelectionStart = txtdate.TextLength Then
